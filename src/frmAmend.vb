@@ -52,7 +52,7 @@ Public Class frmAmend
             Next
             ' An empty list is written as "", which LoadData treats as unset, so the machine-wide
             ' list shows again next time.
-            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\IXRIRIX Logic\LandeRen\", "Extensions", strExtensions, Microsoft.Win32.RegistryValueKind.String)
+            My.Computer.Registry.SetValue("HKEY_CURRENT_USER\Software\TorneFen\LandeRen\", "Extensions", strExtensions, Microsoft.Win32.RegistryValueKind.String)
         Catch ex As Exception
             WriteLog(flog, bolLog, ex.Message)
         End Try
@@ -63,8 +63,8 @@ Public Class frmAmend
         lvApps.Items.Clear()
         ' The current user's value wins; the machine-wide one is read only when it is empty or
         ' missing.
-        Dim strExtensions As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\IXRIRIX Logic\LandeRen\", "Extensions", "")
-        If strExtensions = "" Then strExtensions = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\IXRIRIX Logic\LandeRen\", "Extensions", "")
+        Dim strExtensions As String = My.Computer.Registry.GetValue("HKEY_CURRENT_USER\Software\TorneFen\LandeRen\", "Extensions", "")
+        If strExtensions = "" Then strExtensions = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\TorneFen\LandeRen\", "Extensions", "")
         If Not strExtensions = "" Then
             Dim arrExtensions() As String = strExtensions.Split("|")
             For i = 0 To arrExtensions.GetUpperBound(0)

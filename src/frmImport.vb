@@ -334,10 +334,10 @@ Public Class frmImport
             ' folder created under iFolder.
             For Each lv In lvFiles.Items
                 If lv.Selected = True Then
-                    If strPath.EndsWith("\") Then
+                    If strPath.EndsWith(IO.Path.DirectorySeparatorChar) Then
                         ImportDocsAndFolders(strPath & lv.Text, strPath & lv.Text, False, False)
                     Else
-                        ImportDocsAndFolders(strPath & "\" & lv.Text, strPath & "\" & lv.Text, False, False)
+                        ImportDocsAndFolders(strPath & IO.Path.DirectorySeparatorChar & lv.Text, strPath & IO.Path.DirectorySeparatorChar & lv.Text, False, False)
                     End If
                 End If
             Next
@@ -346,10 +346,10 @@ Public Class frmImport
             ' are not needed here, so literals are passed.
             For Each lv In lvFiles.Items
                 If lv.Selected = True Then
-                    If strPath.EndsWith("\") Then
+                    If strPath.EndsWith(IO.Path.DirectorySeparatorChar) Then
                         ProcessDoc(strPath & lv.Text, lv.Text, strPath, True, False, 0, 0)
                     Else
-                        ProcessDoc(strPath & "\" & lv.Text, lv.Text, strPath, True, False, 0, 0)
+                        ProcessDoc(strPath & IO.Path.DirectorySeparatorChar & lv.Text, lv.Text, strPath, True, False, 0, 0)
                     End If
                 End If
             Next
@@ -410,7 +410,7 @@ Public Class frmImport
 
         For Each lvItm In lv.Items
             If lvItm.Selected = True Then
-                GetDirectorySize(path & "\" & lvItm.Text, lngFiles, True)
+                GetDirectorySize(path & IO.Path.DirectorySeparatorChar & lvItm.Text, lngFiles, True)
             End If
         Next
         Return lngFiles
@@ -456,7 +456,7 @@ Public Class frmImport
 
         ' Folder-only mode creates the folder chain and imports no files.
         If bolJustFolders = True Then
-            LocateFolder(strRootDir, strRootDir & "\dummy.doc", iFolder)
+            LocateFolder(strRootDir, strRootDir & IO.Path.DirectorySeparatorChar & "dummy.doc", iFolder)
             Exit Sub
         End If
         lngFilesImported = 0
@@ -516,7 +516,7 @@ Public Class frmImport
         ' created when the option is on. LocateFolder never creates the last path segment, so a
         ' file name is appended to make fld itself the deepest folder.
         If bolCreateFolder = False And chkEmptyFolders.Checked = True Then
-            LocateFolder(strRootDir, fld & "\dummy.doc", iFolder)
+            LocateFolder(strRootDir, fld & IO.Path.DirectorySeparatorChar & "dummy.doc", iFolder)
         End If
     End Sub
 
@@ -660,7 +660,7 @@ Public Class frmImport
         ImportDoc2 = False
         ' The description is the file name without its last extension, e.g. "C:\In\Report.v2.docx"
         ' gives "Report.v2".
-        strDesc = Mid(FilePath, InStrRev(FilePath, "\") + 1)
+        strDesc = Mid(FilePath, InStrRev(FilePath, IO.Path.DirectorySeparatorChar) + 1)
 
         If InStr(1, strDesc, ".") > 0 Then strDesc = Mid(strDesc, 1, InStrRev(strDesc, ".") - 1)
 
@@ -762,7 +762,7 @@ Public Class frmImport
         Try
 
             If InStr(1, FilePath, ".") > 0 Then strExt = Mid(FilePath, InStrRev(FilePath, ".") + 1)
-            If InStr(1, FilePath, "\") > 0 Then strSearchFileName = Mid(FilePath, InStrRev(FilePath, "\") + 1)
+            If InStr(1, FilePath, IO.Path.DirectorySeparatorChar) > 0 Then strSearchFileName = Mid(FilePath, InStrRev(FilePath, IO.Path.DirectorySeparatorChar) + 1)
             Sparms = iFldr.Database.Session.DMS.CreateProfileSearchParameters
             Sparms.Add(imProfileAttributeID.imProfileDescription, strDesc)
             Sparms.Add(imProfileAttributeID.imProfileType, strAppCode)
@@ -1121,8 +1121,8 @@ Public Class frmImport
 
         ObjType = iFolder.ObjectType.ObjectType
 
-        strDir = Split(strRootPath, "\", , CompareMethod.Text)
-        strFolder = Split(strFullPath, "\", , CompareMethod.Text)
+        strDir = Split(strRootPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
+        strFolder = Split(strFullPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         If UBound(strDir) > 0 Then
             strRUF = strDir(UBound(strDir))
             For V = 0 To UBound(strFolder)
