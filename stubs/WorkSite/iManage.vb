@@ -458,7 +458,7 @@ Namespace Com.Interwoven.WorkSite.iManage
                                                                   ByVal strLocation As String) As IManCheckinResult
             CheckInExToFolderAsNewDocumentWithResults = New IManCheckinResult
             Try
-                E.InnerText = Convert.ToBase64String(IO.File.ReadAllBytes(strPath))
+                A("content") = Convert.ToBase64String(IO.File.ReadAllBytes(strPath))
                 A("number") = Store.NextValue("number")
                 iFolder.E.AppendChild(E)
                 Store.Save()
