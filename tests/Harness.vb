@@ -14,13 +14,13 @@ Public Class UI
     Private Shared mError As Exception
 
     Public Shared Sub Run(ByVal body As Action, Optional ByVal onDialog As Action(Of Form) = Nothing,
-                          Optional ByVal answer As Func(Of String, String) = Nothing, Optional ByVal onTick As Action = Nothing)
+                          Optional ByVal answer As Func(Of String, String) = Nothing)
         mError = Nothing
         Messages.Clear()
         Dim t As New Threading.Thread(
             Sub()
                 Dim tm As New Timer With {.Interval = 50}
-                AddHandler tm.Tick, Sub() Tick(onDialog, answer, onTick)
+                AddHandler tm.Tick, Sub() Tick(onDialog, answer)
                 tm.Start()
                 Try
                     body()
@@ -36,8 +36,7 @@ Public Class UI
         If mError IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(mError).Throw()
     End Sub
 
-    Private Shared Sub Tick(ByVal onDialog As Action(Of Form), ByVal answer As Func(Of String, String), ByVal onTick As Action)
-        If onTick IsNot Nothing Then onTick()
+    Private Shared Sub Tick(ByVal onDialog As Action(Of Form), ByVal answer As Func(Of String, String))
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible AndAlso mActed.Add(f) Then
                 Dim dlg As Form = f
@@ -142,8 +141,7 @@ Public MustInherit Class TestBase
     ''' <summary>Opens the import dialog on iFolder, lets the test fill it, and clicks OK.</summary>
     Protected Function Import(ByVal strDir As String, Optional ByVal setup As Action(Of frmImport) = Nothing,
                               Optional ByVal onDialog As Action(Of Form) = Nothing,
-                              Optional ByVal answer As Func(Of String, String) = Nothing,
-                              Optional ByVal onTick As Action = Nothing) As frmImport
+                              Optional ByVal answer As Func(Of String, String) = Nothing) As frmImport
         Dim frm As frmImport = Nothing
         UI.Run(Sub()
                    frm = New frmImport
@@ -152,7 +150,7 @@ Public MustInherit Class TestBase
                    If setup IsNot Nothing Then setup(frm)
                    frm.btnOK.PerformClick()
                    If Not frm.IsDisposed Then frm.Close()
-               End Sub, onDialog, answer, onTick)
+               End Sub, onDialog, answer)
         Return frm
     End Function
 
