@@ -154,6 +154,23 @@ Public MustInherit Class TestBase
         Return frm
     End Function
 
+    ''' <summary>Picks names in the advanced viewer: the folder at the path, then those items.</summary>
+    Protected Function Pick(ByVal strPath As String, ParamArray strNames() As String) As Action(Of Form)
+        Return Sub(dlg)
+                   Dim viewer As ExplorerStyleViewer = dlg
+                   Dim node As TreeNode = viewer.tvFolders.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "/")
+                   For Each strName As String In strPath.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
+                       node.Expand()
+                       node = node.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = strName)
+                   Next
+                   viewer.tvFolders.SelectedNode = node
+                   For Each lItem As ListViewItem In viewer.lstFiles.Items
+                       lItem.Selected = strNames.Contains(lItem.Text)
+                   Next
+                   viewer.btnOK.PerformClick()
+               End Sub
+    End Function
+
     ''' <summary>The folder at a path of names below Letters.</summary>
     Protected Function Folder(ParamArray strNames() As String) As IManFolder
         Folder = Dms.GetFolder("Letters")

@@ -40,23 +40,6 @@ Public Class ImportTests
         Assert.Equal("DOC", Docs(Folder("Clients", "A"))("a").GetAttributeValueByID(imProfileAttributeID.imProfileClass))
     End Sub
 
-    ''' <summary>Picks names in the advanced viewer: the folder at the path, then those items.</summary>
-    Private Function Pick(ByVal strPath As String, ParamArray strNames() As String) As Action(Of Form)
-        Return Sub(dlg)
-                   Dim viewer As ExplorerStyleViewer = dlg
-                   Dim node As TreeNode = viewer.tvFolders.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "/")
-                   For Each strName As String In strPath.Split({"/"c}, StringSplitOptions.RemoveEmptyEntries)
-                       node.Expand()
-                       node = node.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = strName)
-                   Next
-                   viewer.tvFolders.SelectedNode = node
-                   For Each lItem As ListViewItem In viewer.lstFiles.Items
-                       lItem.Selected = strNames.Contains(lItem.Text)
-                   Next
-                   viewer.btnOK.PerformClick()
-               End Sub
-    End Function
-
     <Fact>
     Public Sub AdvancedSelectionImportsTheFilesPickedOrEachFolderPicked()
         SetMachine("Extensions", "txt,WORD")
