@@ -398,8 +398,23 @@ Namespace Com.Interwoven.WorkSite.iManage
         End Property
     End Class
 
-    Public Class IManDocument
+    ''' <summary>A document or folder: it has rights, and Update saves what was set on it.</summary>
+    Public Class IManSecuredObject
         Inherits IManObject
+
+        Public ReadOnly Property Security As IManSecurity
+            Get
+                Return New IManSecurity With {.E = E}
+            End Get
+        End Property
+
+        Public Sub Update()
+            Store.Save()
+        End Sub
+    End Class
+
+    Public Class IManDocument
+        Inherits IManSecuredObject
 
         Public ReadOnly Property Number As Integer
             Get
@@ -433,15 +448,6 @@ Namespace Com.Interwoven.WorkSite.iManage
             End Set
         End Property
 
-        Public ReadOnly Property Security As IManSecurity
-            Get
-                Return New IManSecurity With {.E = E}
-            End Get
-        End Property
-
-        Public Sub Update()
-            Store.Save()
-        End Sub
     End Class
 
     Public Class IManDocuments
@@ -474,7 +480,7 @@ Namespace Com.Interwoven.WorkSite.iManage
     ''' (Workspace, Tab, DocumentFolder, FolderShortcut).
     ''' </summary>
     Public Class IManFolder
-        Inherits IManObject
+        Inherits IManSecuredObject
 
         Friend Shared Function Wrap(ByVal el As XmlElement) As IManFolder
             Select Case el.Name
@@ -546,16 +552,6 @@ Namespace Com.Interwoven.WorkSite.iManage
                 Return New IManPairs(Of IManAdditionalProperty)(E, "Property", "value")
             End Get
         End Property
-
-        Public ReadOnly Property Security As IManSecurity
-            Get
-                Return New IManSecurity With {.E = E}
-            End Get
-        End Property
-
-        Public Sub Update()
-            Store.Save()
-        End Sub
     End Class
 
     Public Class IManDocumentFolder
