@@ -70,6 +70,7 @@ Public Class CommandTests
     <Fact>
     Public Sub ExecuteRunsBehindTheTrialNoticeLogsAndShowsButtonsFromSettings()
         Registry.SetValue(CmdSettings, "LicenseKey", "notthekey")
+        Registry.SetValue(CmdSettings, "Log", "Y")
         Registry.SetValue(CmdSettings, "ShowAmendButton", "N")
         LoadDms(strUnicode:="N")
         Registry.SetValue(CmdSettings, "ShowAdvancedButton", "Y")
