@@ -398,7 +398,7 @@ Namespace Com.Interwoven.WorkSite.iManage
         End Property
     End Class
 
-    ''' <summary>A document or folder: it has rights, and Update saves what was set on it.</summary>
+    ''' <summary>A document or folder: it has rights and profile fields, and Update saves what was set on it.</summary>
     Public Class IManSecuredObject
         Inherits IManObject
 
@@ -411,6 +411,10 @@ Namespace Com.Interwoven.WorkSite.iManage
         Public Sub Update()
             Store.Save()
         End Sub
+
+        Public Function GetAttributeValueByID(ByVal id As imProfileAttributeID) As String
+            Return A("a" & CInt(id))
+        End Function
     End Class
 
     Public Class IManDocument
@@ -434,10 +438,6 @@ Namespace Com.Interwoven.WorkSite.iManage
         Public Sub SetAttributeByID(ByVal id As imProfileAttributeID, ByVal value As Object)
             A("a" & CInt(id)) = CStr(value)
         End Sub
-
-        Public Function GetAttributeValueByID(ByVal id As imProfileAttributeID) As String
-            Return A("a" & CInt(id))
-        End Function
 
         Public Property HasAttachments As Boolean
             Get
@@ -560,10 +560,6 @@ Namespace Com.Interwoven.WorkSite.iManage
 
     Public Class IManWorkspace
         Inherits IManFolder
-
-        Public Function GetAttributeValueByID(ByVal id As imProfileAttributeID) As String
-            Return A("a" & CInt(id))
-        End Function
     End Class
 
     Public Class IManFolderShortcut
