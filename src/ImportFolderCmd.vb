@@ -54,6 +54,7 @@ Public Class ImportFolderCmd
         ' above are already set.
         Dim temp As New System.Drawing.Bitmap(Me.GetType(), "tornefen16.bmp")
         mBitmap = temp.GetHbitmap
+        temp.Dispose()
 Error_Handler_Exit:
         Exit Sub
 Error_Handler:
@@ -121,9 +122,12 @@ Error_Handler:
                 WriteLog(flog, bolLog, "Running in Trial Mode")
                 Dim frm As New frmTrial
                 frm.ShowDialog()
+                frm.Dispose()
             End If
             ' This must run before IsUnicodeAllowed, which reads the session through this folder.
+            ' A shortcut is resolved to its folder, as in Update.
             iFolder = mContext.Item("SelectedFolderObject")
+            If iFolder.ObjectType.ObjectType = imObjectType.imTypeFolderShortcut Then iFolder = CType(iFolder, IManFolderShortcut).Resolve()
             AllowUnicodeData = IsUnicodeAllowed(iFolder.Database.Session)
             frmUCLog = New frmImport()
             ' As with Log, a missing value shows the button, but a missing key hides it.
@@ -138,12 +142,14 @@ Error_Handler:
                 frmUCLog.btnAdvanced.Visible = False
             End If
             frmUCLog.ShowDialog()
+            frmUCLog.Dispose()
         Catch ex As Exception
             WriteLog(flog, bolLog, ex.Message)
         End Try
         WriteLog(flog, bolLog, "*************** Processing Finished *******************")
-        ' Closing flushes the log. Clearing flog makes the next Execute reopen it.
-        flog.Close()
+        ' Closing flushes the log. Clearing flog makes the next Execute reopen it. flog is Nothing
+        ' when an error came before the log was opened.
+        If flog IsNot Nothing Then flog.Close()
         flog = Nothing
     End Sub
 

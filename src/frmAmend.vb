@@ -72,9 +72,9 @@ Public Class frmAmend
 
                 Dim lItem As ListViewItem
                 lItem = lvApps.Items.Add(arrDetails(0))
-                lItem.SubItems.Add(arrDetails(1))
+                lItem.SubItems.Add(If(arrDetails.GetUpperBound(0) > 0, arrDetails(1), ""))
                 ' Fields past the third are ignored. When called from the constructor, dlgImport
-                ' is still Nothing, so a two-field entry gets an empty doc class.
+                ' is still Nothing, so an entry of one or two fields gets an empty doc class.
                 If arrDetails.GetUpperBound(0) > 1 Then
                     lItem.SubItems.Add(arrDetails(2))
                 ElseIf dlgImport Is Nothing Then
@@ -98,13 +98,13 @@ Public Class frmAmend
         Dim strItem As String = InputBox("Enter Extension,Worksite Application Code, Worksite Document Class: e.g. DOC,WORD,LETTER", "Included Extensions")
 
         ' InStr returns a nonzero position when a comma is present; input without one, including
-        ' Cancel's empty string, is ignored.
+        ' Cancel's empty string, is ignored. An entry without a doc class gets an empty one.
         If InStr(1, strItem, ",") Then
             Dim strDetails() As String = Split(strItem, ",")
             Dim lItem As ListViewItem
             lItem = lvApps.Items.Add(strDetails(0))
             lItem.SubItems.Add(strDetails(1))
-            lItem.SubItems.Add(strDetails(2))
+            lItem.SubItems.Add(If(UBound(strDetails) > 1, strDetails(2), ""))
         End If
 
     End Sub
@@ -118,7 +118,7 @@ Public Class frmAmend
                 Dim strDetails() As String = Split(strItem, ",")
                 lItem.Text = strDetails(0)
                 lItem.SubItems(1).Text = strDetails(1)
-                lItem.SubItems(2).Text = strDetails(2)
+                lItem.SubItems(2).Text = If(UBound(strDetails) > 1, strDetails(2), "")
             End If
         End If
     End Sub

@@ -169,8 +169,7 @@ Public Class frmImport
         End If
 
         ' 19 is the length of "<Advanced Selection". A shorter text cannot be a marker, so it must
-        ' be an existing directory. Longer texts are checked with IO.Directory.Exists before the
-        ' standard import starts.
+        ' be an existing directory. A longer text that is not a marker must be one too.
         If txtImportDir.Text.Length < 19 Then
             If Dir(txtImportDir.Text, FileAttribute.Directory) = "" Then
                 MsgBox("Directory " & txtImportDir.Text & " does not exist")
@@ -181,8 +180,8 @@ Public Class frmImport
             End If
         Else
             If txtImportDir.Text.Substring(0, 19) <> "<Advanced Selection" Then
-                If txtImportDir.Text = "" Then
-                    MsgBox("Please select a folder to import")
+                If IO.Directory.Exists(txtImportDir.Text) = False Then
+                    MsgBox("Directory " & txtImportDir.Text & " does not exist")
                     bolProcessing = False
                     btnOK.Text = "OK"
                     Exit Sub
@@ -700,9 +699,10 @@ Public Class frmImport
                 ' Conversion happens after the profile is built. The file checked in is the new
                 ' .msg.
                 If chkConvertEML.Checked = True Then
-                    If FilePath.EndsWith(".eml") = True Then
+                    If FilePath.EndsWith(".eml", StringComparison.OrdinalIgnoreCase) = True Then
                         myRDOMail = ConvertEMLToMSG(FilePath, strEMLFilePath)
-                        CType(myRDOMail, IDisposable).Dispose()
+                        ' A failed conversion gives Nothing, and the .eml itself is checked in.
+                        If TypeOf myRDOMail Is IDisposable Then CType(myRDOMail, IDisposable).Dispose()
                     End If
                 End If
 
@@ -923,14 +923,14 @@ Public Class frmImport
     Private Function ConvertEMLToMSG(ByRef strImportfile As String, ByRef strEMLPath As String) As Redemption.RDOMail
         Dim i As Integer = 0
         Dim myRDOSession As New Redemption.RDOSession
-        Dim newImportfile As String = strImportfile.Replace(".eml", ".msg")
+        Dim newImportfile As String = Replace(strImportfile, ".eml", ".msg")
         strEMLPath = strImportfile
         Try
             ' Never overwrites an existing file: "mail.eml" gives "mail.msg", then "mail_1.msg",
             ' "mail_2.msg" and so on.
             While IO.File.Exists(newImportfile)
                 i += 1
-                newImportfile = strImportfile.Replace(".eml", "_" & i.ToString & ".msg")
+                newImportfile = Replace(strImportfile, ".eml", "_" & i.ToString & ".msg")
             End While
             Dim myRDOMail As Redemption.RDOMail = myRDOSession.GetMessageFromMsgFile(newImportfile, True)
 
@@ -1125,9 +1125,9 @@ Public Class frmImport
         strFolder = Split(strFullPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         If UBound(strDir) > 0 Then
             strRUF = strDir(UBound(strDir))
-            For V = 0 To UBound(strFolder)
-                ' The first segment equal to the root's last name is the start. If none matches, X
-                ' stays 0 and the walk starts at the drive segment.
+            For V = UBound(strDir) To UBound(strFolder)
+                ' The first segment from the root's depth on that equals the root's last name is the
+                ' start. If none matches, X stays 0 and the walk starts at the drive segment.
                 If UCase(strFolder(V)) = UCase(strRUF) Then
                     X = V
                     Exit For
@@ -1157,9 +1157,10 @@ Public Class frmImport
 
         WriteLog(flog, bolLog, "Checking for folder " & strFolderName & " in existing folder " & iFldr.Name)
         bolFolderExist = False
-        ' A folder whose own name matches is reused, so importing "C:\Clients" into a WorkSite
-        ' folder "Clients" does not nest "Clients\Clients".
-        If UCase(iFldr.Name) = UCase(strFolderName) Then
+        ' The selected folder is reused when its own name matches, so importing "C:\Clients" into a
+        ' WorkSite folder "Clients" does not nest "Clients\Clients". Below it, a subfolder of the
+        ' same name as its parent is found or created as any other.
+        If UCase(iFldr.Name) = UCase(strFolderName) And iFldr Is iFolder Then
             iFol0 = iFldr
         Else
             For Each iFol In iFldr.SubFolders

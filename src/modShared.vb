@@ -19,10 +19,10 @@ Module modShared
     Public rootfolder As IManFolder
 
     ''' <summary>
-    ''' Writes one line with the date and time, only when logging is on.
+    ''' Writes one line with the date and time, only when logging is on and the log is open.
     ''' </summary>
     Public Sub WriteLog(ByVal fWriter As System.IO.StreamWriter, ByVal bolLogOn As Boolean, ByVal strText As String)
-        If bolLogOn = True Then
+        If bolLogOn = True And fWriter IsNot Nothing Then
             fWriter.WriteLine(Format(Now, "yyyy-MM-dd HH:mm:ss") & " " & strText)
         End If
     End Sub

@@ -49,9 +49,9 @@ Public Class CommandTests
         Assert.Equal(CommandStatus.nrGrayedCommand, StatusFor(Nothing))
     End Sub
 
-    ''' <summary>Runs Execute on the selected folder; gives whether the import dialog showed its Amend and Advanced buttons.</summary>
-    Private Function Execute(ByVal selected As IManFolder) As Boolean()
-        Dim shown As Boolean() = Nothing
+    ''' <summary>Runs Execute on the selected folder; gives whether the import dialog showed its Amend and Advanced buttons, and its folder.</summary>
+    Private Function Execute(ByVal selected As IManFolder) As Object()
+        Dim shown As Object() = Nothing
         UI.Run(Sub()
                    Dim cmd As New ImportFolderCmd
                    Dim ctx As New ContextItems
@@ -61,7 +61,7 @@ Public Class CommandTests
                End Sub,
                Sub(dlg)
                    Dim frm As frmImport = dlg
-                   shown = {frm.btnAmendAppMapping.Visible, frm.btnAdvanced.Visible}
+                   shown = {frm.btnAmendAppMapping.Visible, frm.btnAdvanced.Visible, frm.lblFolderName.Text}
                    dlg.Close()
                End Sub)
         Return shown
@@ -74,7 +74,7 @@ Public Class CommandTests
         Registry.SetValue(CmdSettings, "ShowAmendButton", "N")
         LoadDms(strUnicode:="N")
         Registry.SetValue(CmdSettings, "ShowAdvancedButton", "Y")
-        Assert.Equal({False, True}, Execute(Dms.GetFolder("Letters")))
+        Assert.Equal(New Object() {False, True, "Matter\Documents\Letters"}, Execute(Dms.GetFolder("Shortcut")))
         Assert.Equal({"<trial notice>"}, UI.Messages)
         Assert.True(bolTrial)
         Assert.False(AllowUnicodeData)

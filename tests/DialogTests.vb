@@ -49,6 +49,21 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub ApplicationListEntriesMayLackFields()
+        SetUser("Extensions", "doc|rtf,WORD,DOC")
+        Dim inputs As New Queue(Of String)({"txt,ACROBAT", "rtf,MIME"})
+        UI.Run(Sub()
+                   Dim amend As New frmAmend
+                   amend.Show()
+                   amend.mnuAdd.PerformClick()
+                   amend.lvApps.Items(1).Selected = True
+                   amend.mnuEdit.PerformClick()
+                   amend.btnOK.PerformClick()
+               End Sub, Sub(dlg) Enter(dlg, inputs.Dequeue()))
+        Assert.Equal("doc,,|rtf,MIME,|txt,ACROBAT,", Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\" & Settings, "Extensions", ""))
+    End Sub
+
+    <Fact>
     Public Sub LookupsFillTheirBoxesAndSubClassNeedsAClass()
         Dim lists As New List(Of String)
         Dim picked As String() = Nothing

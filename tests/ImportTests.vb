@@ -38,6 +38,10 @@ Public Class ImportTests
         Assert.Equal({"LEGAL=ReadWrite"}, iDoc.Security.GroupACLs.Select(Function(a) a.Group.Name & "=" & a.Right))
         Assert.Equal({"MJONES=Read"}, iDoc.Security.UserACLs.Select(Function(a) a.User.Name & "=" & a.Right))
         Assert.Equal("DOC", Docs(Folder("Clients", "A"))("a").GetAttributeValueByID(imProfileAttributeID.imProfileClass))
+
+        MakeFiles("Docs/Work/Docs/w.txt", "w")
+        Import(IO.Path.Combine(Temp, "Docs", "Work", "Docs"))
+        Assert.Equal({"w"}, Docs(Folder("Docs")).Keys)
     End Sub
 
     <Fact>

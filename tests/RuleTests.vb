@@ -12,6 +12,7 @@ Public Class RuleTests
         Dim cases As New List(Of Tuple(Of String, Action(Of frmImport), String)) From {
             Tuple.Create(Of String, Action(Of frmImport), String)("", Nothing, "Please select a folder to import"),
             Tuple.Create(Of String, Action(Of frmImport), String)("/nonexistent", Nothing, "Directory /nonexistent does not exist"),
+            Tuple.Create(Of String, Action(Of frmImport), String)(strIn & "X", Nothing, "Directory " & strIn & "X does not exist"),
             Tuple.Create(Of String, Action(Of frmImport), String)(strIn, Sub(f) f.txtAuthor.Text = "", "You must select an author"),
             Tuple.Create(Of String, Action(Of frmImport), String)(strIn, Sub(f) f.txtSubClass.Text = "NOPE", "Document Sub Class: NOPE is invalid in database: TESTDB"),
             Tuple.Create(Of String, Action(Of frmImport), String)(strIn, Sub(f) f.txtAuthor.Text = "NOPE", "Author: NOPE is invalid in database: TESTDB"),
