@@ -11,12 +11,12 @@ Imports System.Windows
 Public Class ImportFolderCmd
     Implements Com.Interwoven.Worksite.iManExt.ICommand
 
-    '#DEFINEs
-    Private Const tempVirtKey As Integer = &H10000
-    Private Const tempNoInvert As Integer = &H20000
-    Private Const tempShift As Integer = &H40000
-    Private Const tempControl As Integer = &H80000
-    Private Const tempAlt As Integer = &H100000
+    ' Accelerator flags
+    Private Const AccelVirtKey As Integer = &H10000
+    Private Const AccelNoInvert As Integer = &H20000
+    Private Const AccelShift As Integer = &H40000
+    Private Const AccelControl As Integer = &H80000
+    Private Const AccelAlt As Integer = &H100000
 
     '= Private variable decalarations for command propertie
     Private mAccelerator As Integer
@@ -43,7 +43,7 @@ Public Class ImportFolderCmd
         Title = "Imports Documents from folders and subfolders"
         ' The flags are distinct bits, so adding them equals OR-ing them. Virtual key plus Control
         ' plus Asc("V") gives &H10000 + &H80000 + &H56 = &H90056.
-        Accelerator = tempVirtKey + tempControl + Asc("V")
+        Accelerator = AccelVirtKey + AccelControl + Asc("V")
         Type = Com.Interwoven.Worksite.iManExt.CommandType.nrStandardCommand
         Status = Com.Interwoven.Worksite.iManExt.CommandStatus.nrDefaultStatus
         ' The text after the tab is the shortcut label, so keep it in step with Accelerator.
@@ -86,7 +86,7 @@ Error_Handler:
     End Property
 
     Public Sub Execute() Implements Com.Interwoven.Worksite.iManExt.ICommand.Execute
-        Dim frmUCLog As frmImport
+        Dim dlgImport As frmImport
         Dim strAppDataFolder As String
         Dim strLogFileName As String
 
@@ -129,20 +129,20 @@ Error_Handler:
             iFolder = mContext.Item("SelectedFolderObject")
             If iFolder.ObjectType.ObjectType = imObjectType.imTypeFolderShortcut Then iFolder = CType(iFolder, IManFolderShortcut).Resolve()
             AllowUnicodeData = IsUnicodeAllowed(iFolder.Database.Session)
-            frmUCLog = New frmImport()
+            dlgImport = New frmImport()
             ' As with Log, a missing value shows the button, but a missing key hides it.
             If My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\IXRIRIX Logic\LandeRen\", "ShowAmendButton", "Y") = "Y" Then
-                frmUCLog.btnAmendAppMapping.Visible = True
+                dlgImport.btnAmendAppMapping.Visible = True
             Else
-                frmUCLog.btnAmendAppMapping.Visible = False
+                dlgImport.btnAmendAppMapping.Visible = False
             End If
             If My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\IXRIRIX Logic\LandeRen\", "ShowAdvancedButton", "Y") = "Y" Then
-                frmUCLog.btnAdvanced.Visible = True
+                dlgImport.btnAdvanced.Visible = True
             Else
-                frmUCLog.btnAdvanced.Visible = False
+                dlgImport.btnAdvanced.Visible = False
             End If
-            frmUCLog.ShowDialog()
-            frmUCLog.Dispose()
+            dlgImport.ShowDialog()
+            dlgImport.Dispose()
         Catch ex As Exception
             WriteLog(flog, bolLog, ex.Message)
         End Try
