@@ -792,8 +792,8 @@ Public Class frmImport
             IsUnicode = False
         Else
             Dim asciiBytesCount As Integer = System.Text.Encoding.ASCII.GetByteCount(input)
-            Dim unicodBytesCount As Integer = System.Text.Encoding.UTF8.GetByteCount(input)
-            IsUnicode = asciiBytesCount <> unicodBytesCount
+            Dim utf8BytesCount As Integer = System.Text.Encoding.UTF8.GetByteCount(input)
+            IsUnicode = asciiBytesCount <> utf8BytesCount
         End If
     End Function
     ''' <summary>
@@ -829,12 +829,12 @@ Public Class frmImport
         Dim iGacl As IManGroupACL
         Dim iUacl As IManUserACL
         Try
-            Dim strP1 As String = ""
-            Dim strP2 As String = ""
-            Dim strP3 As String = ""
-            Dim strP4 As String = ""
+            Dim strCustom1 As String = ""
+            Dim strCustom2 As String = ""
+            Dim strCustom29 As String = ""
+            Dim strCustom30 As String = ""
 
-            ' Properties come in no fixed order. IMAN___26 is held in strP2 until IMAN___25 is
+            ' Properties come in no fixed order. IMAN___26 is held in strCustom2 until IMAN___25 is
             ' seen, and Custom2 is cleared before Custom1 is set and refilled afterwards, so the
             ' child field is always written after its parent field. IMAN___53/54 handle
             ' Custom29/Custom30 the same way.
@@ -844,17 +844,17 @@ Public Class frmImport
                     Case "IMAN___8"
                         iDoc.SetAttributeByID(imProfileAttributeID.imProfileClass, iProp.Value)
                     Case "IMAN___25"
-                        If strP1 = "" Then
-                            strP1 = iProp.Value
+                        If strCustom1 = "" Then
+                            strCustom1 = iProp.Value
                             iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom2, "")
                             iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom1, iProp.Value)
-                            If strP2 <> "" Then
-                                iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom2, strP2)
+                            If strCustom2 <> "" Then
+                                iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom2, strCustom2)
                             End If
                         End If
                     Case "IMAN___26"
-                        If strP1 = "" Then
-                            strP2 = iProp.Value
+                        If strCustom1 = "" Then
+                            strCustom2 = iProp.Value
                         Else
                             iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom2, iProp.Value)
                         End If
@@ -879,17 +879,17 @@ Public Class frmImport
                     Case "IMAN___36"
                         iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom12, iProp.Value)
                     Case "IMAN___53"
-                        If strP3 = "" Then
-                            strP3 = iProp.Value
+                        If strCustom29 = "" Then
+                            strCustom29 = iProp.Value
                             iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom30, "")
                             iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom29, iProp.Value)
-                            If strP4 <> "" Then
-                                iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom30, strP4)
+                            If strCustom30 <> "" Then
+                                iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom30, strCustom30)
                             End If
                         End If
                     Case "IMAN___54"
-                        If strP3 = "" Then
-                            strP4 = iProp.Value
+                        If strCustom29 = "" Then
+                            strCustom30 = iProp.Value
                         Else
                             iDoc.SetAttributeByID(imProfileAttributeID.imProfileCustom30, iProp.Value)
                         End If
@@ -953,11 +953,11 @@ Public Class frmImport
     ''' checked in, so Update is needed to save these.
     ''' </summary>
     Private Sub SaveEmailMetaData2(ByVal pDoc As IManDocument, ByVal msgfile As String)
-        Dim edm As New Redemption.MAPIUtils
+        Dim myMAPIUtils As New Redemption.MAPIUtils
         Dim email As Redemption.MessageItem
         Try
             If Dir(msgfile) <> "" Then
-                email = edm.GetItemFromMsgFile(msgfile, False)
+                email = myMAPIUtils.GetItemFromMsgFile(msgfile, False)
                 If email IsNot Nothing Then
                     Dim strSubject As String = email.Subject
                     ' Non-ASCII text is reduced to ASCII unless AllowUnicodeData is set.
@@ -1022,8 +1022,8 @@ Public Class frmImport
             WriteLog(flog, bolLog, "SaveEmailMetaData (" & pDoc.Number & ") : " & ex.Message)
         End Try
         email = Nothing
-        edm.Cleanup()
-        edm = Nothing
+        myMAPIUtils.Cleanup()
+        myMAPIUtils = Nothing
     End Sub
     ''' <summary>
     ''' The exact-match search can still return other users, so ItemByName confirms the name itself
@@ -1108,7 +1108,7 @@ Public Class frmImport
     Private Function LocateFolder(ByVal strRootPath As String, ByVal strFullPath As String, ByVal iSelectedFolder As IManFolder) As IManFolder
         Dim strDir() As String
         Dim strFolder() As String
-        Dim strRUF As String
+        Dim strRootName As String
         Dim V As Integer
         Dim X As Integer
         Dim ObjType As imObjectType
@@ -1124,11 +1124,11 @@ Public Class frmImport
         strDir = Split(strRootPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         strFolder = Split(strFullPath, IO.Path.DirectorySeparatorChar, , CompareMethod.Text)
         If UBound(strDir) > 0 Then
-            strRUF = strDir(UBound(strDir))
+            strRootName = strDir(UBound(strDir))
             For V = UBound(strDir) To UBound(strFolder)
                 ' The first segment from the root's depth on that equals the root's last name is the
                 ' start. If none matches, X stays 0 and the walk starts at the drive segment.
-                If UCase(strFolder(V)) = UCase(strRUF) Then
+                If UCase(strFolder(V)) = UCase(strRootName) Then
                     X = V
                     Exit For
                 End If
@@ -1150,9 +1150,9 @@ Public Class frmImport
     ''' </summary>
     Private Function FindDocFolder(ByVal iFldr As IManFolder, ByVal strFolderName As String) As IManFolder
         Dim iFol As IManFolder
-        Dim iFol0 As IManFolder
+        Dim iDocFolder As IManFolder
         Dim bolFolderExist As Boolean
-        Dim iFoldersV1 As IManDocumentFolders
+        Dim iSubFolders As IManDocumentFolders
         FindDocFolder = Nothing
 
         WriteLog(flog, bolLog, "Checking for folder " & strFolderName & " in existing folder " & iFldr.Name)
@@ -1161,13 +1161,13 @@ Public Class frmImport
         ' WorkSite folder "Clients" does not nest "Clients\Clients". Below it, a subfolder of the
         ' same name as its parent is found or created as any other.
         If UCase(iFldr.Name) = UCase(strFolderName) And iFldr Is iFolder Then
-            iFol0 = iFldr
+            iDocFolder = iFldr
         Else
             For Each iFol In iFldr.SubFolders
                 If UCase(iFol.Name) = UCase(strFolderName) Then
                     bolFolderExist = True
                     WriteLog(flog, bolLog, "Folder already exists")
-                    iFol0 = iFol
+                    iDocFolder = iFol
                     Exit For
                 End If
             Next
@@ -1175,22 +1175,22 @@ Public Class frmImport
 
             If bolFolderExist = False Then
                 WriteLog(flog, bolLog, "Attempting to create folder " & strFolderName)
-                iFoldersV1 = iFldr.SubFolders
+                iSubFolders = iFldr.SubFolders
                 ' Creation order: the user's role may create public folders, then the database
                 ' allows it, then the parent inherits security. Only when all fail is a private
                 ' folder created, after a single confirmation per run.
                 If CBool(iFldr.Database.GetUser(iFldr.Database.Session.UserID).Role.GetRoleValueByID(imRoleAttributeID.imRoleFolderCreatePublicFolder)) = True Then
-                    iFol0 = iFoldersV1.AddNewDocumentFolderInheriting(strFolderName, "")
+                    iDocFolder = iSubFolders.AddNewDocumentFolderInheriting(strFolderName, "")
                     WriteLog(flog, bolLog, "Folder created")
                 Else
                     If iFldr.Database.IsOperationAllowed(imDatabaseOperation.imDatabaseCreatePublicFolder) = True Then
-                        iFol0 = iFoldersV1.AddNewDocumentFolder(strFolderName, "")
+                        iDocFolder = iSubFolders.AddNewDocumentFolder(strFolderName, "")
                         WriteLog(flog, bolLog, "Folder created")
-                        iFol0.Security.Inherited = True
-                        iFol0.Update()
+                        iDocFolder.Security.Inherited = True
+                        iDocFolder.Update()
                     Else
                         If iFldr.Security.Inherited = True Then
-                            iFol0 = iFoldersV1.AddNewDocumentFolderInheriting(strFolderName, "")
+                            iDocFolder = iSubFolders.AddNewDocumentFolderInheriting(strFolderName, "")
                         Else
                             If bolCreatePrivateFolders = False Then
                                 Dim i As MsgBoxResult
@@ -1202,20 +1202,20 @@ Public Class frmImport
                                     bolCreatePrivateFolders = True
                                 End If
                             End If
-                            iFol0 = iFoldersV1.AddNewDocumentFolder(strFolderName, "")
+                            iDocFolder = iSubFolders.AddNewDocumentFolder(strFolderName, "")
                             WriteLog(flog, bolLog, "Private folder created")
                         End If
                     End If
                 End If
                 ' New folders get the name/value properties that RefileDoc later copies onto
                 ' documents.
-                iFol0.Update()
-                AddNVPS(iFol0)
+                iDocFolder.Update()
+                AddNVPS(iDocFolder)
             End If
             WriteLog(flog, bolLog, "Finished FindDocFolder routine")
-            iFoldersV1 = Nothing
+            iSubFolders = Nothing
         End If
-        FindDocFolder = iFol0
+        FindDocFolder = iDocFolder
     End Function
 
     ''' <summary>
