@@ -32,11 +32,17 @@ Public Class CommandTests
         Assert.Null(Registry.LocalMachine.OpenSubKey("Software\IXRIRIX Logic\LandeRen"))
     End Sub
 
-    Private Shared Function StatusFor(ByVal selected As Object) As CommandStatus
+    ''' <summary>A command initialized as the client does, with the selected folder in its context when there is one.</summary>
+    Private Shared Function CommandFor(ByVal selected As Object) As ImportFolderCmd
         Dim cmd As New ImportFolderCmd
         Dim ctx As New ContextItems
         If selected IsNot Nothing Then ctx.Add("SelectedFolderObject", selected)
         cmd.Initialize(ctx)
+        Return cmd
+    End Function
+
+    Private Shared Function StatusFor(ByVal selected As Object) As CommandStatus
+        Dim cmd As ImportFolderCmd = CommandFor(selected)
         cmd.Update()
         Return cmd.Status
     End Function
@@ -52,13 +58,7 @@ Public Class CommandTests
     ''' <summary>Runs Execute on the selected folder; gives whether the import dialog showed its Amend and Advanced buttons, and its folder.</summary>
     Private Function Execute(ByVal selected As IManFolder) As Object()
         Dim shown As Object() = Nothing
-        UI.Run(Sub()
-                   Dim cmd As New ImportFolderCmd
-                   Dim ctx As New ContextItems
-                   ctx.Add("SelectedFolderObject", selected)
-                   cmd.Initialize(ctx)
-                   cmd.Execute()
-               End Sub,
+        UI.Run(Sub() CommandFor(selected).Execute(),
                Sub(dlg)
                    Dim frm As frmImport = dlg
                    shown = {frm.btnAmendAppMapping.Visible, frm.btnAdvanced.Visible, frm.lblFolderName.Text}
